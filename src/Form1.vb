@@ -595,7 +595,7 @@ Public Class Form1
         Print(1, "        ====== 材  料  デ  ー  タ ======" + vbCrLf)
         Print(1, "材料番号    ヤング率    ポアソン比    板  厚" + vbCrLf)
         For j = 1 To nm
-            Print(1, mm(j), Space(3) & CStr(ee(j)), pp(j), hh(j), vbCrLf)
+            Print(1, j, Space(3) & CStr(ee(j)), pp(j), hh(j), vbCrLf)
         Next
         Print(1, vbCrLf)
 
@@ -720,7 +720,7 @@ Public Class Form1
             vult(db, ap, t, 3, 6)
             t11 = t(1)
             t12 = t(2)
-            t21 = t(3) / 2
+            t21 = t(3)
             ' When the normal values are equal, the rotation formula would divide by zero, so 45°
             ' is taken instead.
             If Math.Abs(t11 - t12) < 1.0E-30 Then
@@ -948,7 +948,7 @@ Public Class Form1
             If xx(j) < xmin Then xmin = xx(j)
             If yy(j) < ymin Then ymin = yy(j)
             If i <> j Then
-                MessageBox.Show("節点データエラー  節点No= " + CStr(k))
+                MessageBox.Show("節点データエラー  節点No= " + CStr(j))
                 Debugger.Break()
             End If
         Next
