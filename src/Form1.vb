@@ -1409,6 +1409,10 @@ Public Class Form1
     End Sub
 
     Private Sub コピーToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles コピーToolStripMenuItem.Click, ToolStripButton3.Click
+        ' The picture is drawn only in the Paint handler, so it is drawn once more into bmp.
+        bmp = New Bitmap(PictureBox1.Width, PictureBox1.Height)
+        PictureBox1.DrawToBitmap(bmp, New Rectangle(0, 0, bmp.Width, bmp.Height))
+        PictureBox1.Image = bmp
         Clipboard.SetData(DataFormats.Bitmap, PictureBox1.Image)
     End Sub
 
