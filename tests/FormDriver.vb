@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' Drives Form1 as a user does: menu items are clicked, modal windows answered, and the picture
 ''' box is rendered as it is drawn on screen.
