@@ -1200,9 +1200,14 @@ Public Class Form1
 
     ''' <summary>
     ''' The order is required. alloc rebuilds io, which fix1 shortens. fmtk needs lo. fix1 needs the
-    ''' unfactored tk. skyline1 overwrites tk and tf. Output1 reads the solution in tu.
+    ''' unfactored tk. skyline1 overwrites tk and tf, so tf is first set again from the loads kept
+    ''' in tf0. Output1 reads the solution in tu.
     ''' </summary>
     Private Sub 実行ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 実行ToolStripMenuItem.Click, ToolStripButton2.Click
+        Dim i As Integer
+        For i = 1 To np2
+            tf(i) = tf0(i)
+        Next
         alloc()
         fmtk()
         fix1()

@@ -41,6 +41,9 @@ Public Class JobTests
             Next
             Assert.Equal(4, ElementStresses().Count)
             Assert.Contains("最大変位(絶対値)= 4.0311e-02 ( 節点番号 6 )", f.ToolStripStatusLabel1.Text)
+            ' The run button stays enabled, and a second run solves the same loads again.
+            Answering(Sub() f.ToolStripButton2.PerformClick())
+            Near(0.04, Displacement(6)(0))
         End Using
     End Sub
 
