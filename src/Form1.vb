@@ -911,125 +911,128 @@ Public Class Form1
         TextBox1.Text = fname
 
         FileOpen(1, fname, OpenMode.Input)
-        Input(1, np)
-        Input(1, nm)
-        Input(1, ne)
-        Input(1, nb)
-        Input(1, nf)
+        Try
+            Input(1, np)
+            Input(1, nm)
+            Input(1, ne)
+            Input(1, nb)
+            Input(1, nf)
 
-        np2 = 2 * np
-        For i = 1 To np2
-            tf(i) = 0.0
-            ifix(i) = 0
-            tu(i) = 0.0
-            tu0(i) = 0.0
-            tf0(i) = 0.0
-        Next
-
-        For i = 1 To np
-            xx(i) = 0.0
-            yy(i) = 0.0
-            ee(i) = 0.0
-            mm(i) = 0
-            pp(i) = 0.0
-            hh(i) = 0.0
-
-        Next
-
-        For i = 1 To np
-            Input(1, j)
-            Input(1, x1)
-            Input(1, y1)
-            xx(i) = x1
-            yy(i) = y1
-            ' scaleset below recomputes the extents and dxy from scratch.
-            If xx(j) > xmax Then xmax = xx(j)
-            If yy(j) > ymax Then ymax = yy(j)
-            If xx(j) < xmin Then xmin = xx(j)
-            If yy(j) < ymin Then ymin = yy(j)
-            If i <> j Then
-                MessageBox.Show("節点データエラー  節点No= " + CStr(j))
-                Debugger.Break()
-            End If
-        Next
-
-        dxy = Math.Abs(xmax - ymax)
-        If Math.Abs(ymax - ymin) > dxy Then dxy = Math.Abs(ymax - ymin)
-
-        For i = 1 To nm
-            Input(1, mm(i))
-            Input(1, ee(i))
-            Input(1, pp(i))
-            Input(1, hh(i))
-            If mm(i) <> i Then
-                MessageBox.Show(" 材 料データエラー !! --順序がおかしい ??-- ")
-                Debugger.Break()
-            End If
-        Next
-        For i = 1 To ne
-            Input(1, j)
-            Input(1, imax)
-            Input(1, jmax)
-            Input(1, kk)
-            ' mm first receives material numbers for the order check. Here mm(1..ne) is
-            ' overwritten with each element's material, which fmtk and Output1 read.
-            Input(1, mm(i))
-            ndn(i, 1) = imax
-            ndn(i, 2) = jmax
-            ndn(i, 3) = kk
-            If i <> j Then
-                MessageBox.Show(" 要素データエラー !! 順序がおかしい ?? ")
-                Debugger.Break()
-            End If
-        Next
-
-        ' Initialization
-
-        For i = 1 To np2
-            ifix(i) = 0
-            tu(i) = 0.0
-            tf(i) = 0.0
-            tf0(i) = 0.0
-            tu0(i) = 0.0
-        Next
-
-        For i = 1 To nb
-            Input(1, j)
-            Input(1, j1)
-            Input(1, x1)
-            Input(1, j2)
-            Input(1, y1)
-            ifix(2 * j - 1) = j1
-            ifix(2 * j) = j2
-            ' tu starts out holding the prescribed values that fix1 uses. tu0 keeps them for the
-            ' report, because the solve overwrites tu.
-            tu(2 * j - 1) = x1
-            tu(2 * j) = y1
-            tu0(2 * j - 1) = x1
-            tu0(2 * j) = y1
-            ibound(i) = j 'どの節点が拘束されているか
-        Next
-
-        ' Loading data
-
-        If nf <> 0 Then
-            For i = 1 To nf
-                Input(1, j) 'どの節点に荷重がかかっているか
-                Input(1, treal1)
-                Input(1, treal2)
-                ff(i) = j
-                ' Loads are assigned, not added, so a node listed twice keeps its last load. tf0
-                ' keeps the loads because skyline1 replaces tf with the solution.
-                tf(2 * j - 1) = treal1
-                tf(2 * j) = treal2
-                tf0(2 * j - 1) = treal1
-                tf0(2 * j) = treal2
-                iload(i) = j
+            np2 = 2 * np
+            For i = 1 To np2
+                tf(i) = 0.0
+                ifix(i) = 0
+                tu(i) = 0.0
+                tu0(i) = 0.0
+                tf0(i) = 0.0
             Next
-        End If
 
-        Input(1, name0)
-        FileClose(1)
+            For i = 1 To np
+                xx(i) = 0.0
+                yy(i) = 0.0
+                ee(i) = 0.0
+                mm(i) = 0
+                pp(i) = 0.0
+                hh(i) = 0.0
+
+            Next
+
+            For i = 1 To np
+                Input(1, j)
+                Input(1, x1)
+                Input(1, y1)
+                xx(i) = x1
+                yy(i) = y1
+                ' scaleset below recomputes the extents and dxy from scratch.
+                If xx(j) > xmax Then xmax = xx(j)
+                If yy(j) > ymax Then ymax = yy(j)
+                If xx(j) < xmin Then xmin = xx(j)
+                If yy(j) < ymin Then ymin = yy(j)
+                If i <> j Then
+                    MessageBox.Show("節点データエラー  節点No= " + CStr(j))
+                    Debugger.Break()
+                End If
+            Next
+
+            dxy = Math.Abs(xmax - ymax)
+            If Math.Abs(ymax - ymin) > dxy Then dxy = Math.Abs(ymax - ymin)
+
+            For i = 1 To nm
+                Input(1, mm(i))
+                Input(1, ee(i))
+                Input(1, pp(i))
+                Input(1, hh(i))
+                If mm(i) <> i Then
+                    MessageBox.Show(" 材 料データエラー !! --順序がおかしい ??-- ")
+                    Debugger.Break()
+                End If
+            Next
+            For i = 1 To ne
+                Input(1, j)
+                Input(1, imax)
+                Input(1, jmax)
+                Input(1, kk)
+                ' mm first receives material numbers for the order check. Here mm(1..ne) is
+                ' overwritten with each element's material, which fmtk and Output1 read.
+                Input(1, mm(i))
+                ndn(i, 1) = imax
+                ndn(i, 2) = jmax
+                ndn(i, 3) = kk
+                If i <> j Then
+                    MessageBox.Show(" 要素データエラー !! 順序がおかしい ?? ")
+                    Debugger.Break()
+                End If
+            Next
+
+            ' Initialization
+
+            For i = 1 To np2
+                ifix(i) = 0
+                tu(i) = 0.0
+                tf(i) = 0.0
+                tf0(i) = 0.0
+                tu0(i) = 0.0
+            Next
+
+            For i = 1 To nb
+                Input(1, j)
+                Input(1, j1)
+                Input(1, x1)
+                Input(1, j2)
+                Input(1, y1)
+                ifix(2 * j - 1) = j1
+                ifix(2 * j) = j2
+                ' tu starts out holding the prescribed values that fix1 uses. tu0 keeps them for the
+                ' report, because the solve overwrites tu.
+                tu(2 * j - 1) = x1
+                tu(2 * j) = y1
+                tu0(2 * j - 1) = x1
+                tu0(2 * j) = y1
+                ibound(i) = j 'どの節点が拘束されているか
+            Next
+
+            ' Loading data
+
+            If nf <> 0 Then
+                For i = 1 To nf
+                    Input(1, j) 'どの節点に荷重がかかっているか
+                    Input(1, treal1)
+                    Input(1, treal2)
+                    ff(i) = j
+                    ' Loads are assigned, not added, so a node listed twice keeps its last load. tf0
+                    ' keeps the loads because skyline1 replaces tf with the solution.
+                    tf(2 * j - 1) = treal1
+                    tf(2 * j) = treal2
+                    tf0(2 * j - 1) = treal1
+                    tf0(2 * j) = treal2
+                    iload(i) = j
+                Next
+            End If
+
+            Input(1, name0)
+        Finally
+            FileClose(1)
+        End Try
 
         scaleset()
 
