@@ -1212,6 +1212,8 @@ Public Class Form1
             tf(i) = tf0(i)
         Next
         alloc()
+        ' alloc has reported a profile too long for the solver, so nothing is assembled.
+        If lo(np2) > 500000 Then Exit Sub
         fmtk()
         fix1()
         skyline1()
@@ -1272,6 +1274,9 @@ Public Class Form1
         If Math.Abs(dstress) < 1.0E-4 Then
             MessageBox.Show("Uniform color !! ( We have no need to plot contourmap. )")
             DrawMode = 1
+            For i = 1 To n
+                bns(i).Dispose()
+            Next
             Exit Sub
         End If
 
@@ -1413,6 +1418,9 @@ Public Class Form1
             mstr = "Tau_xy"
         End If
         g.DrawString(mstr, myfont1, Brushes.Black, x5, y5 - 0.6 * sd)
+        For i = 1 To n
+            bns(i).Dispose()
+        Next
         ToolStripStatusLabel1.Text = " ■最大変位(絶対値)= " & Format(dismax, "0.0000e+00") & " ( 節点番号 " & dismaxnode & " ) ■最大応力 ( " + mstr + " ) = " & Format(stressmax(stresslabel), "0.0000e+00") & " ( 節点番号 " & stressmaxnode(stresslabel) & " )"
     End Sub
 
