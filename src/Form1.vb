@@ -1305,6 +1305,8 @@ Public Class Form1
             j1 = Int((stress(i, i1) - stressmin) / dstress)
             j2 = Int((stress(k, i1) - stressmin) / dstress)
             j3 = j1 + 1
+            ' A triangle whose lowest corner already holds the maximum is band n + 1, held at n.
+            If j3 = n + 1 Then j3 = n
             x1 = xxg(i)
             y1 = yyg(i)
             x2 = xxg(j)

@@ -95,6 +95,11 @@ Public Class JobTests
             Assert.Empty(Pixels(mesh, greenBand))
             Assert.NotEmpty(Pixels(mesh, AddressOf IsBlack))
         End Using
+        Using f = Analysed("layers.dat")
+            ' Every corner of the stiff layer's elements holds the largest σx.
+            f.SigmaxToolStripMenuItem.PerformClick()
+            Assert.NotEmpty(Pixels(Render(f), greenBand))
+        End Using
     End Sub
 
     <Fact>
