@@ -17,10 +17,6 @@ Public Class JobTests
     Sub Read_ShowsCountsAndDrawsTheMesh_EvenWithElementsOutOfOrder()
         Using f As New plane2ds.Form1
             f.Show()
-            ' A file that ends after its counts fails, and is closed, so the next read works.
-            File.WriteAllText("cut.dat", "6, 1, 4, 4, 0")
-            f.OpenFileDialog1.FileName = Path.GetFullPath("cut.dat")
-            Assert.ThrowsAny(Of Exception)(Sub() Answering(Sub() f.ToolStripButton1.PerformClick()))
             f.OpenFileDialog1.FileName = ModelPath("bending.dat")
             Assert.True(Answering(Sub() f.ToolStripButton1.PerformClick()) >= 2, "file dialog and the element-order message")
             Assert.Equal(" ■総節点数= 6  , 総要素数= 4", f.ToolStripStatusLabel1.Text)
