@@ -31,7 +31,7 @@ Partial Class Form1
         Me.解析ToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.実行ToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.表示ToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.分割図ToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.番号なしToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.番号ありToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.変形図ToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -42,9 +42,9 @@ Partial Class Form1
         Me.SigmaxToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.SigmayToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.TauxyToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.HelpToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.編集ToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.コピーToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.HelpToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.HelpToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.VersionToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.StatusStrip1 = New System.Windows.Forms.StatusStrip()
         Me.ToolStripStatusLabel1 = New System.Windows.Forms.ToolStripStatusLabel()
@@ -95,7 +95,7 @@ Partial Class Form1
         'MenuStrip3
         '
         Me.MenuStrip3.BackColor = System.Drawing.SystemColors.ControlLight
-        Me.MenuStrip3.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ファイルToolStripMenuItem, Me.解析ToolStripMenuItem, Me.表示ToolStripMenuItem, Me.HelpToolStripMenuItem, Me.HelpToolStripMenuItem1})
+        Me.MenuStrip3.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ファイルToolStripMenuItem, Me.解析ToolStripMenuItem, Me.表示ToolStripMenuItem, Me.編集ToolStripMenuItem, Me.HelpToolStripMenuItem})
         Me.MenuStrip3.Location = New System.Drawing.Point(0, 0)
         Me.MenuStrip3.Name = "MenuStrip3"
         Me.MenuStrip3.Size = New System.Drawing.Size(848, 24)
@@ -138,18 +138,18 @@ Partial Class Form1
         '
         '表示ToolStripMenuItem
         '
-        Me.表示ToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem1, Me.変形図ToolStripMenuItem, Me.応力ToolStripMenuItem})
+        Me.表示ToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.分割図ToolStripMenuItem, Me.変形図ToolStripMenuItem, Me.応力ToolStripMenuItem})
         Me.表示ToolStripMenuItem.Font = New System.Drawing.Font("MS UI Gothic", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.表示ToolStripMenuItem.Name = "表示ToolStripMenuItem"
         Me.表示ToolStripMenuItem.Size = New System.Drawing.Size(69, 20)
         Me.表示ToolStripMenuItem.Text = "表示(&D)"
         '
-        'ToolStripMenuItem1
+        '分割図ToolStripMenuItem
         '
-        Me.ToolStripMenuItem1.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.番号なしToolStripMenuItem, Me.番号ありToolStripMenuItem})
-        Me.ToolStripMenuItem1.Name = "ToolStripMenuItem1"
-        Me.ToolStripMenuItem1.Size = New System.Drawing.Size(180, 22)
-        Me.ToolStripMenuItem1.Text = "分割図"
+        Me.分割図ToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.番号なしToolStripMenuItem, Me.番号ありToolStripMenuItem})
+        Me.分割図ToolStripMenuItem.Name = "分割図ToolStripMenuItem"
+        Me.分割図ToolStripMenuItem.Size = New System.Drawing.Size(180, 22)
+        Me.分割図ToolStripMenuItem.Text = "分割図"
         '
         '番号なしToolStripMenuItem
         '
@@ -213,13 +213,13 @@ Partial Class Form1
         Me.TauxyToolStripMenuItem.Size = New System.Drawing.Size(124, 22)
         Me.TauxyToolStripMenuItem.Text = "tau-xy"
         '
-        'HelpToolStripMenuItem
+        '編集ToolStripMenuItem
         '
-        Me.HelpToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.コピーToolStripMenuItem})
-        Me.HelpToolStripMenuItem.Font = New System.Drawing.Font("MS UI Gothic", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.HelpToolStripMenuItem.Name = "HelpToolStripMenuItem"
-        Me.HelpToolStripMenuItem.Size = New System.Drawing.Size(67, 20)
-        Me.HelpToolStripMenuItem.Text = "編集(&E)"
+        Me.編集ToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.コピーToolStripMenuItem})
+        Me.編集ToolStripMenuItem.Font = New System.Drawing.Font("MS UI Gothic", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+        Me.編集ToolStripMenuItem.Name = "編集ToolStripMenuItem"
+        Me.編集ToolStripMenuItem.Size = New System.Drawing.Size(67, 20)
+        Me.編集ToolStripMenuItem.Text = "編集(&E)"
         '
         'コピーToolStripMenuItem
         '
@@ -227,13 +227,13 @@ Partial Class Form1
         Me.コピーToolStripMenuItem.Size = New System.Drawing.Size(127, 22)
         Me.コピーToolStripMenuItem.Text = "コピー(&C)"
         '
-        'HelpToolStripMenuItem1
+        'HelpToolStripMenuItem
         '
-        Me.HelpToolStripMenuItem1.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.VersionToolStripMenuItem})
-        Me.HelpToolStripMenuItem1.Font = New System.Drawing.Font("MS UI Gothic", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.HelpToolStripMenuItem1.Name = "HelpToolStripMenuItem1"
-        Me.HelpToolStripMenuItem1.Size = New System.Drawing.Size(86, 20)
-        Me.HelpToolStripMenuItem1.Text = "Version(&V)"
+        Me.HelpToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.VersionToolStripMenuItem})
+        Me.HelpToolStripMenuItem.Font = New System.Drawing.Font("MS UI Gothic", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+        Me.HelpToolStripMenuItem.Name = "HelpToolStripMenuItem"
+        Me.HelpToolStripMenuItem.Size = New System.Drawing.Size(86, 20)
+        Me.HelpToolStripMenuItem.Text = "Version(&V)"
         '
         'VersionToolStripMenuItem
         '
@@ -336,13 +336,13 @@ Partial Class Form1
     Friend WithEvents SigmaxToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents SigmayToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents TauxyToolStripMenuItem As ToolStripMenuItem
-    Friend WithEvents HelpToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents 編集ToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents 番号表示なしToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents 節点要素番号表示ToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents コピーToolStripMenuItem As ToolStripMenuItem
-    Friend WithEvents HelpToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents HelpToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents VersionToolStripMenuItem As ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents 分割図ToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents 番号なしToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents 番号ありToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents StatusStrip1 As StatusStrip

@@ -900,7 +900,7 @@ Public Class Form1
     ''' iy, uy); load lines (node, fx, fy); title. An out-of-order number only shows a message, and
     ''' reading continues.
     ''' </summary>
-    Private Sub 読み込みToolStripMenuItem_Click_1(sender As Object, e As EventArgs) Handles 読み込みToolStripMenuItem.Click, ToolStripButton1.Click
+    Private Sub 読み込みToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 読み込みToolStripMenuItem.Click, ToolStripButton1.Click
         Dim imax, jmax, i, j, k, kk, j1, j2 As Integer
         Dim x1, y1, treal1, treal2 As Single
 
