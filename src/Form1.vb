@@ -232,7 +232,7 @@ Public Class Form1
     Private Sub alloc()
         Dim i, ie, m, j, k, is1 As Integer
         Dim node(3) As Integer
-        Dim jmax As New Integer
+        Dim jmin As Integer
 
         ' A DOF used by no element keeps a column of height one, which is just its diagonal.
         For i = 1 To np2
@@ -243,13 +243,13 @@ Public Class Form1
             node(1) = ndn(ie, 1)
             node(2) = ndn(ie, 2)
             node(3) = ndn(ie, 3)
-            jmax = node(1)
-            If node(2) < jmax Then jmax = node(2)
-            If node(3) < jmax Then jmax = node(3)
-            ' jmax holds the lowest node number of the element, so is1 is the first DOF the
+            jmin = node(1)
+            If node(2) < jmin Then jmin = node(2)
+            If node(3) < jmin Then jmin = node(3)
+            ' jmin is the lowest node number of the element, so is1 is the first DOF the
             ' element couples. For example, nodes 5, 3, 8 give is1 = 5, and DOFs 5…16 reach up to
             ' row 5.
-            is1 = 2 * jmax - 1
+            is1 = 2 * jmin - 1
             For m = 1 To 3
                 j = 2 * node(m) - 1
                 k = j + 1
@@ -901,7 +901,7 @@ Public Class Form1
     ''' reading continues.
     ''' </summary>
     Private Sub 読み込みToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 読み込みToolStripMenuItem.Click, ToolStripButton1.Click
-        Dim imax, jmax, i, j, k, kk, j1, j2 As Integer
+        Dim ni, nj, nk, i, j, j1, j2 As Integer
         Dim x1, y1, treal1, treal2 As Single
 
 
@@ -969,15 +969,15 @@ Public Class Form1
             Next
             For i = 1 To ne
                 Input(1, j)
-                Input(1, imax)
-                Input(1, jmax)
-                Input(1, kk)
+                Input(1, ni)
+                Input(1, nj)
+                Input(1, nk)
                 ' mm first receives material numbers for the order check. Here mm(1..ne) is
                 ' overwritten with each element's material, which fmtk and Output1 read.
                 Input(1, mm(i))
-                ndn(i, 1) = imax
-                ndn(i, 2) = jmax
-                ndn(i, 3) = kk
+                ndn(i, 1) = ni
+                ndn(i, 2) = nj
+                ndn(i, 3) = nk
                 If i <> j Then
                     MessageBox.Show(" 要素データエラー !! 順序がおかしい ?? ")
                     Debugger.Break()
