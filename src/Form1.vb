@@ -24,7 +24,6 @@ Public Class Form1
     Dim tk(4000000) As Single
     Dim sigma(nmax, 4) As Single
     Dim stress(nmax, 4) As Single
-    Dim NAME1
     Public sx, sy, xoff, yoff, dxy, fname, fname2
     Dim xx1(nmax), yy1(nmax) As Single
     Public xmax!, ymax!, xmin!, ymin!
@@ -33,7 +32,6 @@ Public Class Form1
     Dim dismax As Single, dismaxnode As Integer
     Public name0 As String
     Dim DrawMode As String = ""
-    Dim CurrentMode As String = ""
 
     ' ★ 追加：拡大縮小・移動用
     Dim offset As PointF = New PointF(0, 0)
@@ -46,11 +44,9 @@ Public Class Form1
     Dim selectStart As Point
     Dim selectEnd As Point
     Dim selectedNodes As New List(Of Integer)
-    Dim markedNodes As New List(Of Integer)
 
     Dim pickedNode As Integer = -1
     Private bmp As Bitmap
-    Dim myfont0 As New Font("Century", 12)
     Dim myfont1 As New Font("Century", 10)
     Dim myfont2 As New Font("Century", 8)
 
@@ -147,8 +143,6 @@ Public Class Form1
 
     Private Sub DrawMesh(g As Graphics)
         Dim pn As New Pen(Color.Black, 0.75F)
-        Dim x1(nmax) As Single
-        Dim y1(nmax) As Single
         Dim i As Integer
         Dim x10, y10, x20, y20, x30, y30 As Single
 
@@ -279,10 +273,8 @@ Public Class Form1
         Dim b(3, 6), de(3, 3), db(3, 6), bdb(6, 6), ae(6) As Single
         Dim x10, y10, x20, y20, x30, y30, area, em, pr, hk, mat As Single
         Dim det, a11, a12, coef As Single
-        Dim zero As Single
-        zero = 0.0
         For i = 1 To lo(np2)
-            tk(i) = zero
+            tk(i) = 0.0
         Next
 
         For ie = 1 To ne
@@ -604,11 +596,7 @@ Public Class Form1
         Print(1, "        ========= 要  素  デ  ー  タ ===========", vbCrLf)
         Print(1, " 要素番号    I             J             K         材料番号", vbCrLf)
         For i = 1 To ne
-            If (i < ne) Then
-                Print(1, i, ndn(i, 1), ndn(i, 2), ndn(i, 3), mm(i), vbCrLf)
-            Else
-                Print(1, i, ndn(i, 1), ndn(i, 2), ndn(i, 3), mm(i), vbCrLf)
-            End If
+            Print(1, i, ndn(i, 1), ndn(i, 2), ndn(i, 3), mm(i), vbCrLf)
         Next
 
 
@@ -1174,9 +1162,6 @@ Public Class Form1
             y = yyg(iload(i))
             tx = tf0(2 * iload(i) - 1)
             ty = tf0(2 * iload(i))
-
-            tx = tf0(2 * iload(i) - 1)
-            ty = tf0(2 * iload(i))
             snorm = Math.Sqrt(tx * tx + ty * ty)
             If snorm <> 0 Then
                 arrowlength = sarrow * snorm / tu_max
@@ -1243,7 +1228,6 @@ Public Class Form1
         Dim x1, y1, x2, y2, x3, y3, xx(3, 5), y4, x4, y5, sf, sd As Single
         Dim lw As Integer
         Dim i1, flag, j, k, m, j1, j2, j3, jj, k1 As Integer
-        Dim es() As Integer = New Integer(256) {}
         Dim plist() As Point
         Dim bns() As Brush = New Brush(256) {}
         Dim mstr() As Char = New Char(10) {}
