@@ -31,7 +31,7 @@ Public Class Form1
     Dim stressmax(4) As Single, stressmaxnode(4) As Integer
     Dim dismax As Single, dismaxnode As Integer
     Public name0 As String
-    Dim DrawMode As String = ""
+    Dim DrawMode As Integer
 
     ' ★ 追加：拡大縮小・移動用
     Dim offset As PointF = New PointF(0, 0)
@@ -728,7 +728,7 @@ Public Class Form1
             sigma(ie, 2) = t11
             sigma(ie, 3) = t12
             sigma(ie, 4) = t21
-            tang = beta * 180.0 / 3.141593
+            tang = beta * 180.0 / pai
             Print(1, SPC(2), ie, Format(t11, "0.0000e+0"), Format(t12, "0.0000e+0"), Format(t21, "0.0000e+0"), Format(stress1, "0.0000e+0"), vbCrLf)
         Next
         Print(1, vbCrLf)
@@ -747,8 +747,8 @@ Public Class Form1
         'フォルダーのフルパスを求める ドライブを含む部分まで
         Dim ds2 As String
         ds2 = Environ("windir") 'ウィンドーズフォルダーのドライブ
-        Dim n As String
-        n = CStr(InStr(ds2, "\", CompareMethod.Binary))
+        Dim n As Integer
+        n = InStr(ds2, "\", CompareMethod.Binary)
         ds2 = Mid$(ds2, 1, n - 1)
 
         Dim d(nmax + 1), s(nmax + 1) As Object
@@ -1046,10 +1046,7 @@ Public Class Form1
     ''' </summary>
     Private Sub scaleset()
         Dim i As Integer
-        Dim xx0 As New Single
-        Dim yy0 As New Single
-        Dim xx1 As New Single
-        Dim yy1 As New Single
+        Dim xx0, yy0, xx1, yy1 As Single
 
         xmax = -1.0E+20
         xmin = 1.0E+20
@@ -1230,11 +1227,11 @@ Public Class Form1
         Dim i1, flag, j, k, m, j1, j2, j3, jj, k1 As Integer
         Dim plist() As Point
         Dim bns() As Brush = New Brush(256) {}
-        Dim mstr() As Char = New Char(10) {}
+        Dim mstr As String = ""
         Dim x5, x6, x7, y7, wr, vr, pxmin, pymin, pxmax, pymax, pxmax2, pymax2 As Single
         n = 256
         lw = n / 4
-        Dim band As Integer = 256 / lw
+        Dim band As Integer = n / lw
         ' lw = 64 and band = 4, so each quarter steps one channel by 4. bns(0) is never used.
         For i = 1 To lw
             bns(i) = New SolidBrush(Color.FromArgb(255, 0, (i - 1) * band, 255))
@@ -1562,8 +1559,8 @@ Public Class Form1
         ' This is a squared pixel distance: nodes within 10 screen px count, whatever the zoom.
         Dim minDist As Double = 100 ' 判定範囲（スクリーン距離の２乗）
         For i = 1 To np
-            Dim screenX As Single = CSng((xxg(i) * zoomFactor) + offset.X)
-            Dim screenY As Single = CSng((yyg(i) * zoomFactor) + offset.Y)
+            Dim screenX As Single = xxg(i) * zoomFactor + offset.X
+            Dim screenY As Single = yyg(i) * zoomFactor + offset.Y
 
             ' マウス位置との距離を計算（スクリーン座標系）
             Dim d As Single = CSng(((mx - screenX) ^ 2) + ((my - screenY) ^ 2))
