@@ -33,13 +33,13 @@ Public Class Form1
     Public name0 As String
     Dim DrawMode As Integer
 
-    ' ★ 追加：拡大縮小・移動用
+    ' 拡大縮小・移動用
     Dim offset As PointF = New PointF(0, 0)
     Dim zoomFactor As Single = 1.0F
     Dim isDragging As Boolean = False
     Dim dragStart As Point
 
-    ' ★ 追加：選択用
+    ' 選択用
     Dim isSelecting As Boolean = False
     Dim selectStart As Point
     Dim selectEnd As Point
@@ -53,7 +53,7 @@ Public Class Form1
     Private Sub PictureBox1_Paint(sender As Object, e As PaintEventArgs) Handles PictureBox1.Paint
         Dim g As Graphics = e.Graphics
 
-        ' ★ ズームと移動のための変換
+        ' ズームと移動のための変換
         g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
         ' Scaling is applied before translation, so a pixel p lands at p·zoomFactor + offset.
         ' DrawStressLabel, DrawNodeNumber, DrawElementNumber and FindNearestNode repeat this
@@ -332,7 +332,7 @@ Public Class Form1
             mult(de, b, db, 3, 3, 6)
             wult(b, db, bdb, 6, 3, 6)
             sult(area, bdb, 6)
-            '-------- 節点口報のアセンブリー ----------
+            '-------- 全体剛性マトリックスへのアセンブリー ----------
             ae(1) = 2 * i - 1
             ae(2) = 2 * i
             ae(3) = 2 * j - 1
@@ -523,7 +523,7 @@ Public Class Form1
         Next
 
 
-        '-------- 直接法による連立方程式の求解終----------
+        '-------- 直接法による連立方程式の求解終了 ----------
 
     End Sub
     ''' <summary>
