@@ -972,16 +972,6 @@ Public Class Form1
                 End If
             Next
 
-            ' Initialization
-
-            For i = 1 To np2
-                ifix(i) = 0
-                tu(i) = 0.0
-                tf(i) = 0.0
-                tf0(i) = 0.0
-                tu0(i) = 0.0
-            Next
-
             For i = 1 To nb
                 Input(1, j)
                 Input(1, j1)
